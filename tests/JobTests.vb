@@ -114,7 +114,7 @@ Public Class JobTests
         frm.chkKEY1.Checked = True : frm.chkKEY2.Checked = False : frm.chkMAP.Checked = True
         Assert.Equal("Complete", Make(frm))
 
-        Dim bytMC() As Byte = File.ReadAllBytes(strDIR & "/newdata.mc")
+        Dim bytMC() As Byte = File.ReadAllBytes(Path.Combine(strDIR, "newdata.mc"))
         Dim bytWAD() As Byte = File.ReadAllBytes(Path.Combine(doom.strPATH, "wad.dat"))
         Assert.Equal(12 * 8320, bytMC.Length)
         Assert.Equal(bytWAD.Take(384), bytMC.Take(384))
@@ -161,7 +161,7 @@ Public Class JobTests
         ' Row 0 is stored last. Black pixels are 0 under a black-first palette, 1 under a white one.
         Dim bytBLK(127) As Byte, bytWHT(127) As Byte
         For i As Integer = 0 To 127
-            bytBLK(i) = &HFF : bytWHT(i) = 0
+            bytBLK(i) = &HFF
         Next
         bytBLK(124) = &HFE : bytWHT(124) = &H1
         Bmp("black.bmp", 0, bytBLK)
