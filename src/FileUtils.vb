@@ -293,11 +293,12 @@ Module FileUtils
         Dim strOUT As String
         With My.Forms.frmMAIN.txtFLEi
             strOUT = System.IO.Path.GetDirectoryName(.Text) & "\" & strFLE
-            BinRead(.Text, bytPIC)
+            If BinRead(.Text, bytPIC) = False Then Exit Sub
         End With
         ' The input is taken as blocks of 8320 bytes, each a 128-byte header followed by 8192
-        ' data bytes. Two blocks (16640 bytes) give 16384 output bytes.
-        Dim intCNT As Integer = CInt(bytPIC.Length / 8320)
+        ' data bytes. Two blocks (16640 bytes) give 16384 output bytes; a trailing part block is
+        ' left out.
+        Dim intCNT As Integer = bytPIC.Length \ 8320
         ReDim bytSRC(intCNT * 1024 * 8 - 1)
         For i = 1 To intCNT
             j = (i - 1) * 1024 * 8
@@ -318,7 +319,7 @@ Module FileUtils
             strOUT = System.IO.Path.GetDirectoryName(.Text) & "\" & strFLE
             BinRead(.Text, bytPIC)
         End With
-        Dim intCNT As Integer = CInt(bytPIC.Length / 8320)
+        Dim intCNT As Integer = bytPIC.Length \ 8320
         ' Unlike WriteBinary, the first block's 128-byte header is kept at the front, so
         ' output length is 128 + n*8192.
         ReDim bytSRC((intCNT * 1024 * 8 - 1) + 128)

@@ -134,7 +134,7 @@ Public Class clsIWAD
                     Exit For
                 End If
             Next intCNT
-            IntToByte(bytWAV.Length - intPTR, bytSZ)    'データサイズ
+            IntToByte(Math.Min(bytWAV.Length - intPTR, bytSE.Length), bytSZ)    'データサイズ
             For intCNT As Integer = intPTR To bytWAV.Length - 1
                 bytSE(intCNT - intPTR) = bytWAV(intCNT)
                 If intCNT - intPTR = (bytSE.Length - 1) Then Exit For
@@ -142,7 +142,7 @@ Public Class clsIWAD
         End If
 
         ' These always write 4 + 4 + 4800 bytes, all zero when se.wav is missing. Sound longer
-        ' than 4800 bytes is cut off.
+        ' than 4800 bytes is cut off, and its stored size is then 4800.
         DataCopy(bytFQ)                                 '再生周波数
         DataCopy(bytSZ)                                 'データサイズ
         DataCopy(bytSE)                                 '効果音データ

@@ -135,6 +135,26 @@ Public Class JobTests
         Assert.All(bytMCS.Skip(640 + 6016).Take(128), Sub(b) Assert.Equal(&HFF, b))
         Assert.Equal("MAP1    ", Text.Encoding.ASCII.GetString(bytMCS, 640 + 84352, 8))
         Assert.Equal({3, 1, 0, 1}, bytMCS.Skip(640 + 97740).Take(4).Select(Function(b) CInt(b)))
+
+        ' Sound past 4800 bytes is cut off, and its stored size with it.
+        File.WriteAllBytes(Path.Combine(strDIR, "se.wav"), Text.Encoding.ASCII.GetBytes("data????" & New String("a"c, 5000)))
+        Assert.Equal("Complete", Make(frm))
+        Assert.Equal(4800, BitConverter.ToInt32(File.ReadAllBytes(Path.Combine(strDIR, "_iwad.mcs")), 640 + 1212))
+    End Sub
+
+    <Fact>
+    Public Sub SingleSaveTakesWholeBlocksAndNeedsItsInput()
+        Dim frm As doom.frmMAIN = Shown()
+        frm.txtFLEi.Text = Path.Combine(strDIR, "in.mc")
+        doom.WriteBinary("out.bin")
+        Assert.False(File.Exists(Path.Combine(strDIR, "out.bin")))
+
+        ' A trailing part block, here half a block, is left out.
+        File.WriteAllBytes(frm.txtFLEi.Text, New Byte(8320 + 4160 - 1) {})
+        doom.WriteBinary("out.bin")
+        doom.WriteBinary2("out.mcs")
+        Assert.Equal(8192, New FileInfo(Path.Combine(strDIR, "out.bin")).Length)
+        Assert.Equal(128 + 8192, New FileInfo(Path.Combine(strDIR, "out.mcs")).Length)
     End Sub
 
     <Fact>
