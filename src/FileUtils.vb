@@ -211,8 +211,9 @@ Module FileUtils
     End Function
 
     Public Function BinRead(ByVal strNAM As String, ByRef bytBUF() As Byte) As Boolean
+        Dim fsBIN As System.IO.FileStream = Nothing
         Try
-            Dim fsBIN As New System.IO.FileStream(strNAM, System.IO.FileMode.Open, System.IO.FileAccess.Read)
+            fsBIN = New System.IO.FileStream(strNAM, System.IO.FileMode.Open, System.IO.FileAccess.Read)
             Dim lngPOS As Long
             Dim lngMAX As Long = fsBIN.Length - 1
             ' An empty file gives ReDim bytBUF(-1), an empty array.
@@ -223,6 +224,7 @@ Module FileUtils
             fsBIN.Close()
             BinRead = True
         Catch ex As Exception
+            If fsBIN IsNot Nothing Then fsBIN.Close()
             BinRead = False
         End Try
     End Function
@@ -281,6 +283,7 @@ Module FileUtils
             fsBIN.Close()
             BinWrite = True
         Catch ex As Exception
+            If fsBIN IsNot Nothing Then fsBIN.Close()
             BinWrite = False
         End Try
     End Function

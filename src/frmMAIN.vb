@@ -20,7 +20,7 @@ Public Class frmMAIN
     End Enum
 
     Private Overloads Sub ByteToInt(ByVal bytVAL() As Byte, ByRef intVAL As UInteger)
-        intVAL = CUInt(BitConverter.ToInt32(bytVAL, 0))
+        intVAL = BitConverter.ToUInt32(bytVAL, 0)
     End Sub
 
     Private Sub btnDIRi_Click(sender As System.Object, e As System.EventArgs) Handles btnDIRi.Click
@@ -92,6 +92,7 @@ Public Class frmMAIN
             strCCD = Trim(strCOL(1))
         Next
 
+        If Not strSET.EndsWith(vbCrLf) Then strSET &= vbCrLf
         strROW = Split(strSET, vbCrLf)
         SET_FONT(COL_VALUE(strROW, IniField.CHAR_FONT), Val(COL_VALUE(strROW, IniField.CHAR_SIZE)), Val(COL_VALUE(strROW, IniField.CHAR_SET)))
         objIWAD.BMAX = Val(COL_VALUE(strROW, IniField.MAX_BLOCK))
@@ -102,7 +103,7 @@ Public Class frmMAIN
         strMSG(2) = COL_VALUE(strROW, IniField.MESSAGE3)
         strMSG(3) = COL_VALUE(strROW, IniField.MESSAGE4)
 
-        ' The last element of the split is skipped.
+        ' The last element of the split, the empty text after the final line break, is skipped.
         For intLOOP As Integer = IniField.OBJTEXT To UBound(strROW) - 1
             SET_OBJTEXT(strROW(intLOOP))
         Next
