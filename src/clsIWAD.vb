@@ -57,12 +57,12 @@ Public Class clsIWAD
         DataCopy(Warp)                                  'ワープ情報
         DataCopy(MAP_INF)                               '使用マップ情報
 
-        Dim bytRES As Boolean = WriteData()
-        If bytRES = True Then
+        Dim bolRES As Boolean = WriteData()
+        If bolRES = True Then
             WriteBinary2("_iwad.mcs")
         End If
 
-        Return bytRES
+        Return bolRES
 
     End Function
     ''' <summary>

@@ -54,11 +54,11 @@ Public Class frmMAIN
         Me.Close()
     End Sub
     Private Sub btnOKi_Click(sender As System.Object, e As System.EventArgs) Handles btnOKi.Click
-        Dim bytRET As Boolean
+        Dim bolRET As Boolean
         Me.Cursor = Cursors.WaitCursor
-        bytRET = objIWAD.Make
+        bolRET = objIWAD.Make
         Me.Cursor = Cursors.Default
-        If bytRET Then MessageBox.Show(strMSG(3))
+        If bolRET Then MessageBox.Show(strMSG(3))
     End Sub
     Private Sub frmDOOM_Load(sender As Object, e As System.EventArgs) Handles MyBase.Load
         Dim strSET As String = ""
