@@ -60,7 +60,7 @@ Public Class frmMAIN
         Me.Cursor = Cursors.Default
         If bolRET Then MessageBox.Show(strMSG(3))
     End Sub
-    Private Sub frmDOOM_Load(sender As Object, e As System.EventArgs) Handles MyBase.Load
+    Private Sub frmMAIN_Load(sender As Object, e As System.EventArgs) Handles MyBase.Load
         Dim strSET As String = ""
         Dim strROW() As String
         Dim strCOL() As String
