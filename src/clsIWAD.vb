@@ -125,7 +125,7 @@ Public Class clsIWAD
 
         If BinRead(frmMAIN.txtDIRi.Text & "\se.wav", bytWAV) = True Then
 
-            IntToByte(Val(frmMAIN.FrequencyBox.Text), bytFQ)   '再生周波数
+            IntToByte(Val(frmMAIN.txtFQ.Text), bytFQ)   '再生周波数
             For intCNT As Integer = 0 To bytWAV.Length - 4   'データブロック位置検索
                 If bytWAV(intCNT) = AscW("d") And bytWAV(intCNT + 1) = AscW("a") And bytWAV(intCNT + 2) = AscW("t") And bytWAV(intCNT + 3) = AscW("a") Then
                     ' This skips the 4-byte tag and its 4-byte length. If no "data" tag is found,

@@ -26,7 +26,7 @@ Partial Class frmMAIN
         Me.txtVERNM = New System.Windows.Forms.TextBox()
         Me.txtVER = New System.Windows.Forms.TextBox()
         Me.Label04 = New System.Windows.Forms.Label()
-        Me.FrequencyBox = New System.Windows.Forms.TextBox()
+        Me.txtFQ = New System.Windows.Forms.TextBox()
         Me.btnNGi = New System.Windows.Forms.Button()
         Me.btnOKi = New System.Windows.Forms.Button()
         Me.btnFLEi = New System.Windows.Forms.Button()
@@ -80,13 +80,13 @@ Partial Class frmMAIN
         Me.Label04.TabIndex = 78
         Me.Label04.Text = "周波数"
         '
-        'FrequencyBox
+        'txtFQ
         '
-        Me.FrequencyBox.Location = New System.Drawing.Point(72, 172)
-        Me.FrequencyBox.Name = "txtFQ"
-        Me.FrequencyBox.Size = New System.Drawing.Size(51, 19)
-        Me.FrequencyBox.TabIndex = 77
-        Me.FrequencyBox.Text = "124"
+        Me.txtFQ.Location = New System.Drawing.Point(72, 172)
+        Me.txtFQ.Name = "txtFQ"
+        Me.txtFQ.Size = New System.Drawing.Size(51, 19)
+        Me.txtFQ.TabIndex = 77
+        Me.txtFQ.Text = "124"
         '
         'btnNGi
         '
@@ -239,7 +239,7 @@ Partial Class frmMAIN
         Me.Controls.Add(Me.Label02)
         Me.Controls.Add(Me.txtMAP)
         Me.Controls.Add(Me.Label04)
-        Me.Controls.Add(Me.FrequencyBox)
+        Me.Controls.Add(Me.txtFQ)
         Me.Controls.Add(Me.btnNGi)
         Me.Controls.Add(Me.btnOKi)
         Me.Controls.Add(Me.btnFLEi)
@@ -265,7 +265,7 @@ Partial Class frmMAIN
     Friend WithEvents txtVERNM As System.Windows.Forms.TextBox
     Friend WithEvents txtVER As System.Windows.Forms.TextBox
     Friend WithEvents Label04 As System.Windows.Forms.Label
-    Friend WithEvents FrequencyBox As System.Windows.Forms.TextBox
+    Friend WithEvents txtFQ As System.Windows.Forms.TextBox
     Friend WithEvents btnNGi As System.Windows.Forms.Button
     Friend WithEvents btnOKi As System.Windows.Forms.Button
     Friend WithEvents btnFLEi As System.Windows.Forms.Button

@@ -133,8 +133,7 @@ Public Class frmMAIN
 
     Private Sub SET_OBJTEXT(ByVal strROW As String)
         Dim strCOL() As String = Split(strROW, "=")
-        ' The key must match a control's Name, searched at any depth, such as "txtFQ" for
-        ' FrequencyBox.
+        ' The key must match a control's Name, searched at any depth, such as "txtFQ".
         Me.Controls.Find(Trim(strCOL(0)), True)(0).Text = Trim(strCOL(1))
     End Sub
 End Class

@@ -109,7 +109,7 @@ Public Class JobTests
         Bmp("icon.bmp", 0, bytICON)
         Bmp("menu01.bmp", 0, New Byte(127) {})
         File.WriteAllBytes(Path.Combine(strDIR, "se.wav"), Text.Encoding.ASCII.GetBytes("RIFFxxxxWAVEdata????" & "abc"))
-        frm.txtVERNM.Text = "TEST" : frm.txtVER.Text = "7" : frm.FrequencyBox.Text = "8000"
+        frm.txtVERNM.Text = "TEST" : frm.txtVER.Text = "7" : frm.txtFQ.Text = "8000"
         frm.txtMAP.Text = "MAP1" : frm.txtMEDI.Text = "3"
         frm.chkKEY1.Checked = True : frm.chkKEY2.Checked = False : frm.chkMAP.Checked = True
         Assert.Equal("Complete", Make(frm))
