@@ -118,12 +118,12 @@ Public Class frmMAIN
         Next
     End Sub
     Private Function GetCTRLS(ByVal objTOP As Control) As Control()
-        Dim coListAC As New ArrayList()
+        Dim objLIST As New ArrayList()
         For Each Ctrl As Control In objTOP.Controls
-            coListAC.Add(Ctrl)
-            coListAC.AddRange(GetCTRLS(Ctrl))
+            objLIST.Add(Ctrl)
+            objLIST.AddRange(GetCTRLS(Ctrl))
         Next
-        Return DirectCast(coListAC.ToArray(GetType(Control)), Control())
+        Return DirectCast(objLIST.ToArray(GetType(Control)), Control())
     End Function
     Private Function COL_VALUE(ByVal strROW() As String, ByVal intINI As IniField) As String
         ' Returns the text between the first and second "=" without trimming.
