@@ -448,7 +448,7 @@ Public Class clsIWAD
                 bytBUF(127) = AscW("^")
             Case 11
                 bytBUF(127) = AscW("_")
-            Case 12
+            Case MEMORY_BLOCK
                 ' Block 12 is the last block. It gets "S" at both ends and 255 at bytes 8 and 9
                 ' instead of a number.
                 bytBUF(0 * 8) = AscW("S")
