@@ -30,7 +30,7 @@ Module FileUtils
         ' WriteBuffer must already be allocated (possibly empty) before the first call.
         Dim lngLEN As Long = WriteBuffer.Length
         ReDim Preserve WriteBuffer(lngLEN + bytBUF.Length - 1)
-        Array.Copy(bytBUF, 0L, WriteBuffer, lngLEN, CLng(bytBUF.Length))
+        Array.Copy(bytBUF, 0, WriteBuffer, lngLEN, bytBUF.Length)
     End Sub
 
     ''' <summary>
